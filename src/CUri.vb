@@ -256,9 +256,9 @@ Public Class CUri
 		Dim sRes As String
 		Dim iPos1 As Integer
 		Dim sParsedUri As String = parseHostUrl(sURI)
-		' Takes the first occurrence of the host part, so iPos1 is the index of its last
-		' character; in the example it is 19 and the rest is "/dir?x=1".
-		iPos1 = InStr(sURI, sParsedUri) + Len(sParsedUri) - 1
+		' The host part ends at a slash or the end, so iPos1 is the index of its last
+		' character even when its text also stands in the scheme ("ftp://ftp/pub").
+		iPos1 = InStr(sURI & "/", sParsedUri & "/") + Len(sParsedUri) - 1
 		If iPos1 < Len(sURI) Then
 			sRes = Right(sURI, Len(sURI) - iPos1)
 		Else
@@ -277,7 +277,7 @@ Public Class CUri
 		Dim sRes as String
 		Dim iPos1 as Integer
 		dim sParsedUri as String = parseHostUrl(sURI)
-		iPos1 = InStr(sURI, sParsedUri) + Len(sParsedUri) - 1
+		iPos1 = InStr(sURI & "/", sParsedUri & "/") + Len(sParsedUri) - 1
 		if iPos1 < Len(sURI) Then
 			sRes = Right(sURI, Len(sURI) - iPos1)
 		Else
