@@ -27,7 +27,7 @@ Public Class CUri
 	''' Schemes not listed here fall through and return 0.
 	''' </summary>
 	Private Function getPortFromProtocol(ByVal sProtocol As String) As Integer
-		Select Case sProtocol
+		Select Case LCase(sProtocol)
 			Case CURI_DEFAULT_TCPPROTOCOL
 				Return 80
 			Case "https"
@@ -210,7 +210,7 @@ Public Class CUri
 		Dim iAdd As Integer
 		If InStr(Len(sPrtc), sURI, "://") = Len(sPrtc) + 1 Then
 			iAdd = 3
-		ElseIf InStr(Len(sPrtc), sURI, ":") = Len(sPrtc) + 1 Then
+		ElseIf InStr(Len(sPrtc), sURI, ":") = Len(sPrtc) + 1 And Left(sURI, Len(sPrtc)) = sPrtc Then
 			iAdd = 1
 		Else
 			' The scheme was defaulted rather than written, so this makes iPos1 zero and the
@@ -256,9 +256,13 @@ Public Class CUri
 		Dim sRes As String
 		Dim iPos1 As Integer
 		Dim sParsedUri As String = parseHostUrl(sURI)
-		' The host part ends at a slash or the end, so iPos1 is the index of its last
-		' character even when its text also stands in the scheme ("ftp://ftp/pub").
-		iPos1 = InStr(sURI & "/", sParsedUri & "/") + Len(sParsedUri) - 1
+		' The host part ends at a slash or the end and starts after a written "scheme://", so
+		' iPos1 is the index of its last character even when its text also stands in the
+		' scheme ("ftp://ftp/pub") or it is empty ("file:///etc").
+		Dim sPrtc As String = parseProtocol(sURI)
+		Dim iStart As Integer = 1
+		If Left(sURI, Len(sPrtc) + 3) = sPrtc & "://" Then iStart = Len(sPrtc) + 4
+		iPos1 = InStr(iStart, sURI & "/", sParsedUri & "/") + Len(sParsedUri) - 1
 		If iPos1 < Len(sURI) Then
 			sRes = Right(sURI, Len(sURI) - iPos1)
 		Else
@@ -277,7 +281,10 @@ Public Class CUri
 		Dim sRes as String
 		Dim iPos1 as Integer
 		dim sParsedUri as String = parseHostUrl(sURI)
-		iPos1 = InStr(sURI & "/", sParsedUri & "/") + Len(sParsedUri) - 1
+		Dim sPrtc As String = parseProtocol(sURI)
+		Dim iStart As Integer = 1
+		If Left(sURI, Len(sPrtc) + 3) = sPrtc & "://" Then iStart = Len(sPrtc) + 4
+		iPos1 = InStr(iStart, sURI & "/", sParsedUri & "/") + Len(sParsedUri) - 1
 		if iPos1 < Len(sURI) Then
 			sRes = Right(sURI, Len(sURI) - iPos1)
 		Else

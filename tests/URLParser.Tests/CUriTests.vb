@@ -71,6 +71,7 @@ Public Class CUriTests
 	<Fact>
 	Public Sub ResourceFollowsAHostThatAlsoStandsInTheScheme()
 		Assert.Equal("/pub", Parse("ftp://ftp/pub").Resource)
+		Assert.Equal("/etc/x", Parse("file:///etc/x").Resource)
 	End Sub
 
 	' Job 5
