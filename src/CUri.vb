@@ -157,12 +157,12 @@ Public Class CUri
 		' Backslashes count as slashes, so positions agree with the other parsers.
 		sURI = Replace(sURI, "\", "/")
 		Dim iSlash As Integer = InStr(sURI, "/")
-		Dim iSemicolon As Integer = InStr(sURI, ":")
+		Dim iColon As Integer = InStr(sURI, ":")
 		Dim iPos As Integer
 		' A colon counts as the scheme separator only if no slash comes before it, except the
 		' slash right after it. With neither slash nor colon the input is a bare host and gets
 		' the default scheme.
-		If (iSlash = 0 And iSemicolon = 0) Or (iSlash > 0 And iSlash <= iSemicolon + 1) Then
+		If (iSlash = 0 And iColon = 0) Or (iSlash > 0 And iSlash <= iColon + 1) Then
 			iPos = InStr(sURI, "://")
 			If iPos > 0 And iPos <= iSlash - 1 Then
 				Return Left(sURI, iPos - 1)
@@ -172,10 +172,10 @@ Public Class CUri
 		Else
 			' Text before the colon holding a dot or "@" is a host or credentials, so
 			' "example.com:8080" and "u@h:21" fall back to http.
-			If InStr(Left(sURI, iSemicolon), ".") > 0 Or InStr(Left(sURI, iSemicolon), "@") > 0 Then
-				iSemicolon = 0
+			If InStr(Left(sURI, iColon), ".") > 0 Or InStr(Left(sURI, iColon), "@") > 0 Then
+				iColon = 0
 			End If
-			iPos = iSemicolon
+			iPos = iColon
 			If iPos > 0 Then
 				Return Left(sURI, iPos - 1)
 			Else
