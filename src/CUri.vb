@@ -255,14 +255,14 @@ Public Class CUri
 		sURI = Replace(sURI, "\", "/")
 		Dim sRes As String
 		Dim iPos1 As Integer
-		Dim sParsedUri As String = parseHostUrl(sURI)
+		Dim sHostUrl As String = parseHostUrl(sURI)
 		' The host part ends at a slash or the end and starts after a written "scheme://", so
 		' iPos1 is the index of its last character even when its text also stands in the
 		' scheme ("ftp://ftp/pub") or it is empty ("file:///etc").
 		Dim sPrtc As String = parseProtocol(sURI)
 		Dim iStart As Integer = 1
 		If Left(sURI, Len(sPrtc) + 3) = sPrtc & "://" Then iStart = Len(sPrtc) + 4
-		iPos1 = InStr(iStart, sURI & "/", sParsedUri & "/") + Len(sParsedUri) - 1
+		iPos1 = InStr(iStart, sURI & "/", sHostUrl & "/") + Len(sHostUrl) - 1
 		If iPos1 < Len(sURI) Then
 			sRes = Right(sURI, Len(sURI) - iPos1)
 		Else
@@ -280,11 +280,11 @@ Public Class CUri
 		sURI = Replace(sURI, "\", "/")
 		Dim sRes as String
 		Dim iPos1 as Integer
-		dim sParsedUri as String = parseHostUrl(sURI)
+		dim sHostUrl as String = parseHostUrl(sURI)
 		Dim sPrtc As String = parseProtocol(sURI)
 		Dim iStart As Integer = 1
 		If Left(sURI, Len(sPrtc) + 3) = sPrtc & "://" Then iStart = Len(sPrtc) + 4
-		iPos1 = InStr(iStart, sURI & "/", sParsedUri & "/") + Len(sParsedUri) - 1
+		iPos1 = InStr(iStart, sURI & "/", sHostUrl & "/") + Len(sHostUrl) - 1
 		if iPos1 < Len(sURI) Then
 			sRes = Right(sURI, Len(sURI) - iPos1)
 		Else
@@ -304,17 +304,17 @@ Public Class CUri
 	Private Function parseUsername(ByVal sURI As String) As String
 
 		Dim sUsername As String
-		Dim sPort As String
+		Dim sCredentials As String
 		Dim sHostUrl As String = parseHostUrl(sURI)
 		Dim iPos1 As Integer = InStr(sHostUrl, "@")
 		' Without "@" there are no credentials and Nothing is returned.
 		If iPos1 > 0 Then
-			sPort = Left(sHostUrl, iPos1 - 1)
-			Dim iPos2 As Integer = InStr(sPort, ":")
+			sCredentials = Left(sHostUrl, iPos1 - 1)
+			Dim iPos2 As Integer = InStr(sCredentials, ":")
 			If iPos2 > 0 Then
-				sUsername = Left(sPort, iPos2 - 1)
+				sUsername = Left(sCredentials, iPos2 - 1)
 			Else
-				sUsername = sPort
+				sUsername = sCredentials
 			End If
 		End If
 
@@ -325,16 +325,16 @@ Public Class CUri
 	Private Function parsePassword(ByVal sURI As String) As String
 
 		Dim sPassword As String
-		Dim sPort As String
+		Dim sCredentials As String
 		Dim sHostUrl As String = parseHostUrl(sURI)
 		Dim iPos1 As Integer = InStr(sHostUrl, "@")
 		If iPos1 > 0 Then
-			sPort = Left(sHostUrl, iPos1 - 1)
-			Dim iPos2 As Integer = InStr(sPort, ":")
+			sCredentials = Left(sHostUrl, iPos1 - 1)
+			Dim iPos2 As Integer = InStr(sCredentials, ":")
 			' The password is the text after the first colon before "@"; a user part with no
 			' colon gives Nothing.
 			If iPos2 > 0 Then
-				sPassword = Right(sPort, Len(sPort) - iPos2)
+				sPassword = Right(sCredentials, Len(sCredentials) - iPos2)
 			End If
 		End If
 
