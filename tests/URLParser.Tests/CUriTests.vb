@@ -6,7 +6,7 @@ Public Class CUriTests
 		Return oUri
 	End Function
 
-	' Job 1: the written scheme, else http; text before the colon holding "." or "@" is a host.
+	' The written scheme, else http; text before the colon holding "." or "@" is a host.
 	<Theory>
 	<InlineData("https://example.com/", "https")>
 	<InlineData("mailto:someone@example.com", "mailto")>
@@ -17,7 +17,6 @@ Public Class CUriTests
 		Assert.Equal(sProtocol, Parse(sUri).Protocol)
 	End Sub
 
-	' Job 2
 	<Fact>
 	Public Sub HostAndPortComeWithoutCredentials()
 		Dim oUri As CUri = Parse("ftp://user:pass@ftp.example.com:2121/pub/file.txt")
@@ -33,7 +32,6 @@ Public Class CUriTests
 		Assert.Equal(iPort, Parse(sUri).Port)
 	End Sub
 
-	' Job 3
 	<Fact>
 	Public Sub CredentialsComeFromBeforeTheAt()
 		Dim oUri As CUri = Parse("ftp://user:pass@ftp.example.com/")
@@ -47,7 +45,6 @@ Public Class CUriTests
 		Assert.Null(oUri.Password)
 	End Sub
 
-	' Job 4
 	<Fact>
 	Public Sub ResourceAndQuerySplitAtTheQuestionMark()
 		Dim oUri As CUri = Parse("https://example.com/dir?x=1")
@@ -74,7 +71,6 @@ Public Class CUriTests
 		Assert.Equal("/etc/x", Parse("file:///etc/x").Resource)
 	End Sub
 
-	' Job 5
 	<Fact>
 	Public Sub EmptyUriKeepsThePreviousParse()
 		Dim oUri As New CUri()
